@@ -235,8 +235,6 @@ Public Class Connect : Implements IDTExtensibility2
                             mnewobject(mnewobject.Length - 1).ID = "-1"
                             mnewobject(mnewobject.Length - 1).ObjectName = mCurTab
 
-                            ReDim mnewobject(mnewobject.Length - 1).fields(tbl.Columns.Count - 2)
-
                             For mCol = 1 To tbl.Columns.Count - 1
                                 mloc = mGetLoc(mrow, mCol)
 
@@ -245,8 +243,8 @@ Public Class Connect : Implements IDTExtensibility2
                                     mi = 1
                                     ReDim mnewobject(mnewobject.Length - 1).fields(0)
                                 Else
-                                    mi = mnewobject(mnewobject.Length - 1).fields.Length
-                                    ReDim Preserve mnewobject(mnewobject.Length - 1).fields(mi)
+                                    mi = mnewobject(mnewobject.Length - 1).fields.Length + 1
+                                    ReDim Preserve mnewobject(mnewobject.Length - 1).fields(mi - 1)
                                 End If
                                 mnewobject(mnewobject.Length - 1).fields(mi - 1) = New webref1.sobjectField
                                 mnewobject(mnewobject.Length - 1).fields(mi - 1).fieldname = tbl.Columns(mCol).ColumnName
@@ -308,8 +306,8 @@ Public Class Connect : Implements IDTExtensibility2
                                                     mi = 1
                                                     ReDim mupdateobject(mupdateobject.Length - 1).fields(0)
                                                 Else
-                                                    mi = mupdateobject(mupdateobject.Length - 1).fields.Length
-                                                    ReDim Preserve mupdateobject(mupdateobject.Length - 1).fields(mi)
+                                                    mi = mupdateobject(mupdateobject.Length - 1).fields.Length + 1
+                                                    ReDim Preserve mupdateobject(mupdateobject.Length - 1).fields(mi - 1)
                                                 End If
                                                 mupdateobject(mupdateobject.Length - 1).fields(mi - 1) = New webref1.sobjectField
                                                 mupdateobject(mupdateobject.Length - 1).fields(mi - 1).fieldname = tbl.Columns(mCol).ColumnName
