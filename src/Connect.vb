@@ -326,12 +326,11 @@ Public Class Connect : Implements IDTExtensibility2
                     End If
                 Next
                 ' Both arrays are filled before the dialog opens. After it closes, the sheet
-                ' is redrawn from the table. Any exception in this block is discarded with no
-                ' message.
+                ' is redrawn from the table. Any exception in this block is shown.
                 frm.ShowDialog()
                 mFillData()
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, ex.Source, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         End If
     End Sub
@@ -378,9 +377,8 @@ Public Class Connect : Implements IDTExtensibility2
         Dim mSheet As Excel.Worksheet = ThisWorkbook.ActiveSheet
         Dim mrow As Integer = 1
         Dim mcol As Integer
-        ' Only the contents are cleared, so formats on the sheet remain until they are set
-        ' again below.
-        mSheet.Cells.ClearContents()
+        ' Contents and formats are cleared, so an earlier query's grey bar does not remain.
+        mSheet.Cells.Clear()
 
         rng = mSheet.Range("A1")
 

@@ -98,6 +98,7 @@ Public Class FrmExport2
             selitems.Add(item)
         Next
         selitems.Sort()
+        If selitems.Count = 0 Then Exit Sub
 
         ' The target is one row above the first selected row, clamped to 0. Reinserting the
         ' descending list at this fixed index keeps the block's order: A,B,C,D with C and D
@@ -130,6 +131,7 @@ Public Class FrmExport2
             selitems.Add(item)
         Next
         selitems.Sort()
+        If selitems.Count = 0 Then Exit Sub
         ' seliteminfo holds the label of the row just below the block, clamped to the last row, so
         ' that row's new position can be found after removal.
         maxindex = selitems(selitems.Count - 1) + 1
@@ -144,7 +146,7 @@ Public Class FrmExport2
         ' The block goes right after the first row whose text matches: A,B,C,D with A and B
         ' selected leaves C,D, and A and B are inserted at 1, giving C,A,B,D. In A,B,C with C
         ' selected, the remembered label was removed, so nothing matches. maxindex 2 then exceeds
-        ' the last index 1, and the item is appended, leaving the order unchanged.
+        ' the last index 1, and the block is appended in its own order, leaving the order unchanged.
         For i = 0 To destls.Items.Count - 1
             If seliteminfo = destls.Items(i) Then
                 maxindex = i + 1
@@ -156,7 +158,7 @@ Public Class FrmExport2
         End If
         For i = 0 To selitems2.Count - 1
             If noitems = True Then
-                destls.Items.Add(selitems2(i))
+                destls.Items.Add(selitems2(selitems2.Count - 1 - i))
                 destls.SetSelected(destls.Items.Count - 1, True)
             Else
                 destls.Items.Insert(maxindex, selitems2(i))
@@ -195,8 +197,8 @@ Public Class FrmExport2
         Else
             j = mFields.Length
             mRet = j.ToString
+            CType(Me.ParentForm, mainExport).mOpen("3")
         End If
-        CType(Me.ParentForm, mainExport).mOpen("3")
     End Sub
 
     ''' <summary>

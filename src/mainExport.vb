@@ -7,9 +7,6 @@ Public Class mainExport
         mOpen("1")
     End Sub
 
-    ''' <summary>
-    ''' Step "3" with mRet still "cancel" (no fields chosen) queries nothing and keeps the field step.
-    ''' </summary>
     Public Sub mOpen(ByVal mStep As String)
         Select Case mStep
             Case "1", "2"
@@ -18,7 +15,6 @@ Public Class mainExport
                 pnlStep.Controls.Clear()
                 If mStep = "1" Then pnlStep.Controls.Add(New FrmExport1) Else pnlStep.Controls.Add(New FrmExport2)
             Case "3"
-                If mRet = "cancel" Then Return
                 Try
                     mQuery()
                     Me.Close()

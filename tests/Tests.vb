@@ -178,6 +178,8 @@ Public Class Tests
                        Find(Of ListBox)(f, "sourcels").SetSelected(i, True)
                    Next
                    move("btnAdd", {})
+                   move("btnPrev", {})
+                   move("btnNext", {})
                    move("btnTop", {1, 2})
                    move("btnBottom", {0})
                    move("btnPrev", {1})
@@ -188,7 +190,7 @@ Public Class Tests
                    Click(f, "Button7")
                End Sub, AddressOf MessageBox)
         Press("远程数据查询")
-        Assert.Equal({"城市,电话,客户名称", "电话,客户名称,城市", "客户名称,城市,电话", "城市,客户名称,电话", "客户名称,城市,电话", "客户名称,城市,电话", ""}, order)
+        Assert.Equal({"城市,电话,客户名称", "城市,电话,客户名称", "城市,电话,客户名称", "电话,客户名称,城市", "客户名称,城市,电话", "城市,客户名称,电话", "客户名称,城市,电话", "客户名称,城市,电话", ""}, order)
         Assert.Equal({"警告"}, mMessages)
     End Sub
 

@@ -178,9 +178,10 @@ Namespace Microsoft.Office.Interop.Excel
             mSheet.Grid.Rows(mRow).Selected = True
         End Sub
 
-        ''' <summary>Empties the values and keeps the formats.</summary>
-        Public Sub ClearContents()
+        ''' <summary>Empties the values and resets the formats.</summary>
+        Public Sub Clear()
             For Each row As DataGridViewRow In mSheet.Grid.Rows
+                row.DefaultCellStyle = New DataGridViewCellStyle
                 For Each cell As DataGridViewCell In row.Cells
                     cell.Value = Nothing
                 Next
