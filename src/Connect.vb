@@ -24,10 +24,10 @@ Public Class Connect : Implements IDTExtensibility2
     ''' Because these buttons are declared WithEvents, assigning a new button in mCreateMenu
     ''' moves the Click handler to it.
     ''' </summary>
-    Private WithEvents MenuItem3 As Office.CommandBarButton
+    Private WithEvents LoginButton As Office.CommandBarButton
     Friend WithEvents ThisWorkbook As Microsoft.Office.Interop.Excel.Workbook
-    Private WithEvents MenuItem2 As Office.CommandBarButton
-    Private WithEvents MenuItem1 As Office.CommandBarButton
+    Private WithEvents UpdateButton As Office.CommandBarButton
+    Private WithEvents QueryButton As Office.CommandBarButton
     Friend WithEvents ThisApplication As Microsoft.Office.Interop.Excel.Application
     Dim applicationObject As Object
     Dim addInInstance As Object
@@ -120,14 +120,14 @@ Public Class Connect : Implements IDTExtensibility2
         ' Initialize menu bar items
         InitMenuBarItems("远程数据管理")
 
-        MenuItem3 = CType(CreateButton(MenuBarItem, "远程登陆"), Office.CommandBarButton)
-        MenuItem1 = CType(CreateButton(MenuBarItem, "远程数据查询"), Office.CommandBarButton)
-        MenuItem2 = CType(CreateButton(MenuBarItem, "远程数据更新"), Office.CommandBarButton)
+        LoginButton = CType(CreateButton(MenuBarItem, "远程登陆"), Office.CommandBarButton)
+        QueryButton = CType(CreateButton(MenuBarItem, "远程数据查询"), Office.CommandBarButton)
+        UpdateButton = CType(CreateButton(MenuBarItem, "远程数据更新"), Office.CommandBarButton)
         ' Buttons are always recreated enabled, so before login the query and update entries
         ' are disabled again on each rebuild.
         If misPass = False Then
-            MenuItem2.Enabled = False
-            MenuItem1.Enabled = False
+            UpdateButton.Enabled = False
+            QueryButton.Enabled = False
         End If
         ' The workbook is captured at build time, and the update and fill code later read its
         ' ActiveSheet.
@@ -171,7 +171,7 @@ Public Class Connect : Implements IDTExtensibility2
     End Sub
 
 
-    Private Sub MenuItem3_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles MenuItem3.Click
+    Private Sub LoginButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles LoginButton.Click
 
         If Not mCheckOnline() Then
 
@@ -184,14 +184,14 @@ Public Class Connect : Implements IDTExtensibility2
             ' login.
             If mRet <> "-1" Then
                 misPass = True
-                MenuItem2.Enabled = True
-                MenuItem1.Enabled = True
+                UpdateButton.Enabled = True
+                QueryButton.Enabled = True
             End If
         End If
     End Sub
 
 
-    Private Sub MenuItem2_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles MenuItem2.Click
+    Private Sub UpdateButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles UpdateButton.Click
         If Not mCheckOnline() Then
 
             MessageBox.Show("不能连接上服务器,请检查您的网络是否连接上Internet", "错误信息", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -418,7 +418,7 @@ Public Class Connect : Implements IDTExtensibility2
 
     End Sub
 
-    Private Sub MenuItem1_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles MenuItem1.Click
+    Private Sub QueryButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles QueryButton.Click
         If Not mCheckOnline() Then
 
             MessageBox.Show("不能连接上服务器,请检查您的网络是否连接上Internet", "错误信息", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -12,7 +12,7 @@ Partial Class FrmExport1
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents objls As System.Windows.Forms.ListBox
     Friend WithEvents btnGo As System.Windows.Forms.Button
-    Friend WithEvents Button7 As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
 
     Private components As System.ComponentModel.IContainer
 
@@ -21,7 +21,7 @@ Partial Class FrmExport1
         Me.Label1 = New System.Windows.Forms.Label
         Me.objls = New System.Windows.Forms.ListBox
         Me.btnGo = New System.Windows.Forms.Button
-        Me.Button7 = New System.Windows.Forms.Button
+        Me.btnCancel = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
         'Label1
@@ -45,16 +45,16 @@ Partial Class FrmExport1
         Me.btnGo.TabIndex = 1
         Me.btnGo.Text = "下一步>>"
         '
-        'Button7
+        'btnCancel
         '
-        Me.Button7.Location = New System.Drawing.Point(408, 328)
-        Me.Button7.Name = "Button7"
-        Me.Button7.TabIndex = 2
-        Me.Button7.Text = "取消"
+        Me.btnCancel.Location = New System.Drawing.Point(408, 328)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.TabIndex = 2
+        Me.btnCancel.Text = "取消"
         '
         'FrmExport1
         '
-        Me.Controls.Add(Me.Button7)
+        Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.btnGo)
         Me.Controls.Add(Me.objls)
         Me.Controls.Add(Me.Label1)

@@ -1,12 +1,12 @@
 ' The query wizard's first step: lists the objects that the service offers by label. btnGo sets
-' mCurTab to the chosen object and tab to its description, and opens the field step; Button7
+' mCurTab to the chosen object and tab to its description, and opens the field step; btnCancel
 ' closes the wizard.
 Public Class FrmExport1
     Private mObjects() As webref1.DescribeSObject
 
     Private Sub FrmExport1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         CType(Me.ParentForm, mainExport).AcceptButton = btnGo
-        CType(Me.ParentForm, mainExport).CancelButton = Button7
+        CType(Me.ParentForm, mainExport).CancelButton = btnCancel
         mObjects = mService.getObjects()
         For Each o As webref1.DescribeSObject In mObjects
             objls.Items.Add(o.label)
@@ -21,7 +21,7 @@ Public Class FrmExport1
         CType(Me.ParentForm, mainExport).mOpen("2")
     End Sub
 
-    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         CType(Me.ParentForm, mainExport).mClose()
     End Sub
 End Class

@@ -12,17 +12,17 @@ Partial Class FrmExport2
     End Sub
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents Button7 As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
     Friend WithEvents sourcels As System.Windows.Forms.ListBox
     Friend WithEvents destls As System.Windows.Forms.ListBox
     Friend WithEvents btnAdd As System.Windows.Forms.Button
     Friend WithEvents btnDel As System.Windows.Forms.Button
     Friend WithEvents btnTop As System.Windows.Forms.Button
     Friend WithEvents btnBottom As System.Windows.Forms.Button
-    Friend WithEvents btnPrev As System.Windows.Forms.Button
-    Friend WithEvents btnNext As System.Windows.Forms.Button
+    Friend WithEvents btnUp As System.Windows.Forms.Button
+    Friend WithEvents btnDown As System.Windows.Forms.Button
     Friend WithEvents btnGo As System.Windows.Forms.Button
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents btnBack As System.Windows.Forms.Button
 
     'Windows 窗体设计器所需的
     Private components As System.ComponentModel.IContainer
@@ -37,14 +37,14 @@ Partial Class FrmExport2
         Me.btnAdd = New System.Windows.Forms.Button
         Me.btnDel = New System.Windows.Forms.Button
         Me.btnTop = New System.Windows.Forms.Button
-        Me.btnPrev = New System.Windows.Forms.Button
+        Me.btnUp = New System.Windows.Forms.Button
         Me.btnBottom = New System.Windows.Forms.Button
-        Me.btnNext = New System.Windows.Forms.Button
+        Me.btnDown = New System.Windows.Forms.Button
         Me.Label1 = New System.Windows.Forms.Label
         Me.Label2 = New System.Windows.Forms.Label
-        Me.Button7 = New System.Windows.Forms.Button
+        Me.btnCancel = New System.Windows.Forms.Button
         Me.btnGo = New System.Windows.Forms.Button
-        Me.Button1 = New System.Windows.Forms.Button
+        Me.btnBack = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
         'sourcels
@@ -89,13 +89,13 @@ Partial Class FrmExport2
         Me.btnTop.TabIndex = 4
         Me.btnTop.Text = "顶部"
         '
-        'btnPrev
+        'btnUp
         '
-        Me.btnPrev.Location = New System.Drawing.Point(472, 128)
-        Me.btnPrev.Name = "btnPrev"
-        Me.btnPrev.Size = New System.Drawing.Size(56, 24)
-        Me.btnPrev.TabIndex = 5
-        Me.btnPrev.Text = "向上"
+        Me.btnUp.Location = New System.Drawing.Point(472, 128)
+        Me.btnUp.Name = "btnUp"
+        Me.btnUp.Size = New System.Drawing.Size(56, 24)
+        Me.btnUp.TabIndex = 5
+        Me.btnUp.Text = "向上"
         '
         'btnBottom
         '
@@ -105,13 +105,13 @@ Partial Class FrmExport2
         Me.btnBottom.TabIndex = 6
         Me.btnBottom.Text = "底部"
         '
-        'btnNext
+        'btnDown
         '
-        Me.btnNext.Location = New System.Drawing.Point(472, 176)
-        Me.btnNext.Name = "btnNext"
-        Me.btnNext.Size = New System.Drawing.Size(56, 24)
-        Me.btnNext.TabIndex = 7
-        Me.btnNext.Text = "向下"
+        Me.btnDown.Location = New System.Drawing.Point(472, 176)
+        Me.btnDown.Name = "btnDown"
+        Me.btnDown.Size = New System.Drawing.Size(56, 24)
+        Me.btnDown.TabIndex = 7
+        Me.btnDown.Text = "向下"
         '
         'Label1
         '
@@ -127,12 +127,12 @@ Partial Class FrmExport2
         Me.Label2.TabIndex = 9
         Me.Label2.Text = "已有字段："
         '
-        'Button7
+        'btnCancel
         '
-        Me.Button7.Location = New System.Drawing.Point(408, 328)
-        Me.Button7.Name = "Button7"
-        Me.Button7.TabIndex = 11
-        Me.Button7.Text = "取消"
+        Me.btnCancel.Location = New System.Drawing.Point(408, 328)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.TabIndex = 11
+        Me.btnCancel.Text = "取消"
         '
         'btnGo
         '
@@ -141,23 +141,23 @@ Partial Class FrmExport2
         Me.btnGo.TabIndex = 10
         Me.btnGo.Text = "下一步>>"
         '
-        'Button1
+        'btnBack
         '
-        Me.Button1.Location = New System.Drawing.Point(232, 328)
-        Me.Button1.Name = "Button1"
-        Me.Button1.TabIndex = 12
-        Me.Button1.Text = "<<上一步"
+        Me.btnBack.Location = New System.Drawing.Point(232, 328)
+        Me.btnBack.Name = "btnBack"
+        Me.btnBack.TabIndex = 12
+        Me.btnBack.Text = "<<上一步"
         '
         'FrmExport2
         '
-        Me.Controls.Add(Me.Button1)
-        Me.Controls.Add(Me.Button7)
+        Me.Controls.Add(Me.btnBack)
+        Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.btnGo)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.Label1)
-        Me.Controls.Add(Me.btnNext)
+        Me.Controls.Add(Me.btnDown)
         Me.Controls.Add(Me.btnBottom)
-        Me.Controls.Add(Me.btnPrev)
+        Me.Controls.Add(Me.btnUp)
         Me.Controls.Add(Me.btnTop)
         Me.Controls.Add(Me.btnDel)
         Me.Controls.Add(Me.btnAdd)

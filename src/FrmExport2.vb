@@ -15,12 +15,12 @@ Public Class FrmExport2
     End Sub
 
     ''' <summary>
-    ''' The parent must be a mainExport; Enter then triggers btnGo and Esc triggers Button7. mFields
+    ''' The parent must be a mainExport; Enter then triggers btnGo and Esc triggers btnCancel. mFields
     ''' is reset and mRet defaults to "cancel", so a result is stored only once btnGo finds fields.
     ''' </summary>
     Private Sub FrmExport2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         CType(Me.ParentForm, mainExport).AcceptButton = btnGo
-        CType(Me.ParentForm, mainExport).CancelButton = Button7
+        CType(Me.ParentForm, mainExport).CancelButton = btnCancel
         mFields = Nothing
         If IsNothing(tab) = False Then
             If IsNothing(tab.fields) = False Then
@@ -88,7 +88,7 @@ Public Class FrmExport2
         selitems2.Clear()
     End Sub
 
-    Private Sub btnPrev_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrev.Click
+    Private Sub btnUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUp.Click
         Dim item As Integer
         Dim selitems As New ArrayList
         Dim selitems2 As New ArrayList
@@ -119,7 +119,7 @@ Public Class FrmExport2
         selitems2.Clear()
     End Sub
 
-    Private Sub btnNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNext.Click
+    Private Sub btnDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDown.Click
         Dim item As Integer
         Dim selitems As New ArrayList
         Dim selitems2 As New ArrayList
@@ -169,7 +169,7 @@ Public Class FrmExport2
         selitems2.Clear()
     End Sub
 
-    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         CType(Me.ParentForm, mainExport).mClose()
     End Sub
 
@@ -204,7 +204,7 @@ Public Class FrmExport2
     ''' <summary>
     ''' Returns to step "1" without changing mFields or mRet.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub btnBack_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBack.Click
         CType(Me.ParentForm, mainExport).mOpen("1")
     End Sub
     ''' <summary>
