@@ -14,8 +14,6 @@ Imports Office = Microsoft.Office.Core
 Imports Crm_Ixlavel.DataAccess
 Imports System.Windows.Forms
 Imports System.Data
-Imports System.Web.Services
-Imports System.Object
 
 <GuidAttribute("C403631E-EE48-4D7D-9023-A994DE80DCB1"), ProgIdAttribute("ZALRAFEN.Connect")> _
 Public Class Connect : Implements IDTExtensibility2
@@ -33,7 +31,7 @@ Public Class Connect : Implements IDTExtensibility2
     Dim addInInstance As Object
     Dim MainMenuBar As Office.CommandBar
     Dim MenuBarItem As Office.CommandBarControl
-    Dim rng As Excel.Range, rng1 As Excel.Range, rng2 As Excel.Range
+    Dim rng As Excel.Range
 
     ''' <summary>
     ''' Set only by a successful login and never cleared, so later menu rebuilds keep the query
@@ -120,9 +118,9 @@ Public Class Connect : Implements IDTExtensibility2
         ' Initialize menu bar items
         InitMenuBarItems("远程数据管理")
 
-        LoginButton = CType(CreateButton(MenuBarItem, "远程登陆"), Office.CommandBarButton)
-        QueryButton = CType(CreateButton(MenuBarItem, "远程数据查询"), Office.CommandBarButton)
-        UpdateButton = CType(CreateButton(MenuBarItem, "远程数据更新"), Office.CommandBarButton)
+        LoginButton = CreateButton(MenuBarItem, "远程登陆")
+        QueryButton = CreateButton(MenuBarItem, "远程数据查询")
+        UpdateButton = CreateButton(MenuBarItem, "远程数据更新")
         ' Buttons are always recreated enabled, so before login the query and update entries
         ' are disabled again on each rebuild.
         If misPass = False Then
@@ -209,7 +207,7 @@ Public Class Connect : Implements IDTExtensibility2
                 Dim mloc As String
                 Dim mId As String
                 Dim mUpdateIndex() As String
-                Dim r As DataRow, m As Boolean
+                Dim r As DataRow
 
                 ' Data starts at row 2 under the header. The scan goes 250 rows past the
                 ' loaded count so that rows typed below the data are also read. Column A
@@ -265,12 +263,10 @@ Public Class Connect : Implements IDTExtensibility2
                             mUpdateIndex(mUpdateIndex.Length - 1) = mId
 
                             For Each r In tbl.Rows
-                                m = False
                                 ' The matching table row is found by its "id" column, trimmed
                                 ' and compared case-insensitively. A key with no match in the
                                 ' table produces no update record.
                                 If (mTrim(r("id"))).ToLower = mId Then
-                                    m = True
                                     Dim newvalue As Boolean = False
                                     For mCol = 1 To tbl.Columns.Count - 1
                                         mloc = mGetLoc(mrow, mCol)
@@ -346,9 +342,9 @@ Public Class Connect : Implements IDTExtensibility2
             myloc = Chr(65 + mcol)
 
         ElseIf mcol < 52 Then
-            myloc = "A" & (Chr(65 + (mcol - 26))).ToString
+            myloc = "A" & Chr(65 + (mcol - 26))
         Else
-            myloc = "B" & (Chr(65 + (mcol - 52))).ToString
+            myloc = "B" & Chr(65 + (mcol - 52))
         End If
         myloc += mrow.ToString
         Return myloc
@@ -433,7 +429,6 @@ Public Class Connect : Implements IDTExtensibility2
             Dim frm As New mainExport
 
             frm.ShowDialog()
-            frm = Nothing
             ' The sheet is refilled only when ds exists.
             If Not IsNothing(ds) Then
                 mFillData()

@@ -174,7 +174,7 @@ Public Class FrmExport2
     End Sub
 
     Private Sub btnGo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGo.Click
-        Dim i, j As Integer
+        Dim i As Integer
         ' mFields follows destls order. For each row, the first field in tab.fields with the same
         ' label is appended, and ReDim Preserve grows the array by one. Rows with no matching
         ' label add nothing.
@@ -193,10 +193,9 @@ Public Class FrmExport2
         Next
         ' mRet carries the field count as text, for example "4", replacing the "cancel" default.
         If mFields Is Nothing OrElse mFields.Length < 1 Then
-            MsgBox("字段不能为空!!", 16, "警告")
+            MsgBox("字段不能为空!!", MsgBoxStyle.Critical, "警告")
         Else
-            j = mFields.Length
-            mRet = j.ToString
+            mRet = mFields.Length.ToString
             CType(Me.ParentForm, mainExport).mOpen("3")
         End If
     End Sub

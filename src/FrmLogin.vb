@@ -13,7 +13,7 @@ Public Class FrmLogin
             Me.Close()
         Catch ex As Exception
             mRet = "-1"
-            MsgBox(ex.Message, 16, "登陆失败")
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "登陆失败")
         End Try
     End Sub
 

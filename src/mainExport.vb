@@ -19,7 +19,7 @@ Public Class mainExport
                     mQuery()
                     Me.Close()
                 Catch ex As Exception
-                    MsgBox(ex.Message, 16, "错误信息")
+                    MsgBox(ex.Message, MsgBoxStyle.Critical, "错误信息")
                 End Try
         End Select
     End Sub
